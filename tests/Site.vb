@@ -43,8 +43,10 @@ Public Class Site
         Return Client.GetStringAsync(Regex.Matches(list, "POST</td><td><a href=""([^""]+)""").Last().Groups(1).Value).Result
     End Function
 
+    ''' <summary>Ends the start script, which ends its servers and removes its nginx folder.</summary>
     Public Sub Dispose() Implements IDisposable.Dispose
-        Server.Kill(True)
+        Process.Start("kill", Server.Id.ToString()).WaitForExit()
+        Server.WaitForExit()
     End Sub
 End Class
 
