@@ -19,9 +19,13 @@ Public Class Site
         Dim deadline = Date.Now.AddMinutes(3)
         Do
             Try
-                If Client.GetAsync("WebForm1.aspx").Result.IsSuccessStatusCode Then Exit Do
-            Catch ex As AggregateException When Date.Now < deadline And Not Server.HasExited
+                Client.GetAsync("WebForm1.aspx").Result.EnsureSuccessStatusCode()
+                Exit Do
+            Catch ex As Exception When Date.Now < deadline And Not Server.HasExited
                 Threading.Thread.Sleep(1000)
+            Catch
+                Dispose()
+                Throw
             End Try
         Loop
     End Sub
