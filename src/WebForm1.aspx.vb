@@ -31,17 +31,17 @@ Public Class WebForm1
     Private Sub Page_Error(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles MyBase.Error
         ' When tracing is off, the browser check and warning are skipped.
         If Trace.IsEnabled Then
-            Dim strUrl As String
+            Dim strBrowser As String
             If Request.Browser.AOL Then
                 'The request comes from an AOL browser
-                strUrl = "AOL Browser"
+                strBrowser = "AOL Browser"
             Else
                 'Any other browser
-                strUrl = "Non-AOL Browser"
+                strBrowser = "Non-AOL Browser"
             End If
 
             ' Trace.Warn writes in red in the trace output and includes the exception's details.
-            Trace.Warn("Error", strUrl, Server.GetLastError)
+            Trace.Warn("Error", strBrowser, Server.GetLastError)
         End If
 
         ' Clearing the error before redirecting keeps it from reaching Application_Error or the
